@@ -13,7 +13,18 @@ Partial Class passwords_auth_otp
     Inherits System.Web.UI.Page
     Implements System.Web.SessionState.IRequiresSessionState
 
-    Public Shared Counter As Integer = 0
+    ' timer ticks since the status changed, in the view state: each browser's page counts its own
+    Public Property Counter As Integer
+        Get
+            Return ViewState("Counter")
+        End Get
+        Set(value As Integer)
+            ViewState("Counter") = value
+        End Set
+    End Property
+
+    ' incorrect codes after which this session's logons to password lists are refused
+    Const MaxLoginFailures As Integer = 5
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         If Not Page.IsPostBack Then
@@ -85,6 +96,12 @@ Partial Class passwords_auth_otp
 
     Protected Sub LogonButton2_Click(sender As Object, e As EventArgs) Handles LogonButton2.Click
 
+        If Session("LoginFailureCount") >= MaxLoginFailures Then
+            StatusLabel.Text = "Login failed - too many incorrect One-Time Passwords."
+            StatusLabel.ForeColor = Drawing.Color.Red
+            Exit Sub
+        End If
+
         If System.Web.HttpContext.Current.Session("OTPType") = "0" Or System.Web.HttpContext.Current.Session("OTPType") = "2" Then
             TOTPAuthentication()
         Else
@@ -136,6 +153,7 @@ Partial Class passwords_auth_otp
             StatusLabel.ForeColor = Drawing.Color.Red
             Timer1.Enabled = True
             Session("PasswordListAuthenticated_" & Session("PasswordListID")) = False
+            Session("LoginFailureCount") += 1
             Audit.AddAuditing("Password List Authentication", System.Web.HttpContext.Current.Session("FirstName") & " " & System.Web.HttpContext.Current.Session("Surname") & " (" & System.Web.HttpContext.Current.Session("UserID") & ") failed to authenticate (One-Time Password) to the Password List called '" & TitleLabel.Text & "'.", Session("PasswordListID"), 0)
             Counter = 0
             StatusLabel.ForeColor = Drawing.Color.Red
@@ -220,8 +238,9 @@ Partial Class passwords_auth_otp
             StatusLabel.ForeColor = Drawing.Color.Red
             Timer1.Enabled = True
             Session("PasswordListAuthenticated_" & Session("PasswordListID")) = False
+            Session("LoginFailureCount") += 1
             Audit.AddAuditing("Password List Authentication", System.Web.HttpContext.Current.Session("FirstName") & " " & System.Web.HttpContext.Current.Session("Surname") & " (" & System.Web.HttpContext.Current.Session("UserID") & ") failed to authenticate (One-Time Password) to the Password List called '" & TitleLabel.Text & "'.", Session("PasswordListID"), 0)
-            ResyncCounter = 0
+            Counter = 0
             StatusLabel.ForeColor = Drawing.Color.Red
             Timer1.Enabled = True
         End If

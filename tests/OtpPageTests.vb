@@ -2,7 +2,7 @@ Imports System.Net
 Imports OtpNet
 Imports Xunit
 
-' One test a job of otp.aspx, through the served site; they run one after another (the page's Counter is Shared).
+' One test a job of otp.aspx, through the served site.
 Public Class OtpPageTests
     Implements IClassFixture(Of Site)
 
@@ -59,6 +59,14 @@ Public Class OtpPageTests
         Dim Said As String = "Test User (" + UserID + ") {0} (One-Time Password) to the Password List called 'List " + Run + "'."
         Assert.Equal({String.Format(Said, "failed to authenticate"), String.Format(Said, "successfully authenticated")},
                      Site.Query("SELECT Description FROM Auditing WHERE PasswordListID = @p0 ORDER BY AuditID", ListID))
+
+        ' five incorrect codes lock the session out, even of the right code
+        Browser = SignIn(AddUser(0, Secret))
+        For Attempt As Integer = 1 To 5
+            Browser.PostBack("LogonButton2", TimeBasedCode(DateTime.UtcNow.AddHours(-1)))
+        Next
+        Assert.Equal(HttpStatusCode.OK, Browser.PostBack("LogonButton2", TimeBasedCode(DateTime.UtcNow)).StatusCode)
+        Assert.Contains("Login failed - too many incorrect One-Time Passwords.", Browser.Page)
     End Sub
 
     <Fact>
