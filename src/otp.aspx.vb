@@ -118,7 +118,6 @@ Partial Class passwords_auth_otp
 
     Public Sub TOTPAuthentication()
         Dim ErrorMessage As String = ""
-        Dim Password As String
         Dim ValidPassword As Boolean = False
         Dim TOTPMaxClockDrift As Integer
 
@@ -165,12 +164,8 @@ Partial Class passwords_auth_otp
     Function TOTPPasswordValid(ByVal TimeStep As Integer, ByVal ClockDrift As Integer) As Boolean
         Dim Secret As String = Authenticate.QueryOTPSecretKey(Session("UserID"))
         Dim ResyncOTP As String
-        Dim password As String
         Dim ValidPassword As Boolean = False
-        Dim PasswordFound As Boolean = False
-        Dim ResyncCounter As Integer = 0
         Dim ReSyncWindowSize As Integer = 0
-        Dim Message As String = ""
 
         ResyncOTP = OneTimePassword.Text
         Dim k = New OathNet.Key(Secret)
@@ -181,7 +176,6 @@ Partial Class passwords_auth_otp
         Dim time = Common.GetCurrentDateTime.ToUniversalTime.AddSeconds(ClockDrift)
 
         Dim tps As TimeSpan = TimeSpan.FromSeconds(TimeStep)
-        Dim nowstamp As Long = (TimeStep - ReSyncWindowSize - ClockDrift)
 
         For i As Integer = -ReSyncWindowSize To ReSyncWindowSize Step 15
             ValidPassword = otpGen.ValidateOtp(ResyncOTP, time.AddSeconds(i), tps, TimeStep)
@@ -195,7 +189,6 @@ Partial Class passwords_auth_otp
     Public Sub HOTPAuthentication()
         Dim ErrorMessage As String = ""
         Dim Secret As String = Authenticate.QueryOTPSecretKey(Session("UserID"))
-        Dim Password As String
         Dim ValidPassword As Boolean = False
         Dim ResyncOTP As String
         Dim PasswordFound As Boolean = False
