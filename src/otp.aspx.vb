@@ -88,8 +88,8 @@ Partial Class passwords_auth_otp
         End If
 
         ' logon
-        Dim sb As String = "clickLogonButton2();"
-        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "CloseWindow", sb.ToString(), True)
+        Dim script As String = "clickLogonButton2();"
+        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "CloseWindow", script, True)
 
     End Sub
 
@@ -169,8 +169,8 @@ Partial Class passwords_auth_otp
 
         ResyncOTP = OneTimePassword.Text
         Dim k = New OathNet.Key(Secret)
-        Dim totp As Integer = 6
-        Dim otpGen = New OathNet.TimeBasedOtpGenerator(k, totp)
+        Dim otpDigits As Integer = 6
+        Dim otpGen = New OathNet.TimeBasedOtpGenerator(k, otpDigits)
 
         ReSyncWindowSize = 60
         Dim time = Common.GetCurrentDateTime.ToUniversalTime.AddSeconds(ClockDrift)
