@@ -2,7 +2,7 @@ Imports System.Net
 Imports OtpNet
 Imports Xunit
 
-' One test a job of otp.aspx, through the served site.
+' What otp.aspx does, tried through the served site.
 Public Class OtpPageTests
     Implements IClassFixture(Of Site)
 
